@@ -60,16 +60,11 @@ Public Class Start_Testy
 
     <Fact>
     Public Sub Zapisany_parametr_wygrywa_z_domyslnym()
-        Na_UI(Sub()
-                  Rejestr_Zapisz("Lista dodatków rozdzielona średnikiem", "Premia uznaniowa;Nagroda")
-                  Try
-                      Dim f As JK_Import_KiP2.JK_Import_KiP2 = Nowy_Program()
-                      Assert.Equal({"Premia uznaniowa", "Nagroda"}, Kontrolka(Of ComboBox)(f, "ComboBox_Dodatek").Items.Cast(Of String))
-                      f.Close()
-                  Finally
-                      Rejestr_Zapisz("Lista dodatków rozdzielona średnikiem", "Premia uznaniowa;Delegacja;Dyżur;Premia_za_dyspozycyjność")
-                  End Try
-              End Sub)
+        Na_UI(Sub() Z_Parametrami(Sub()
+                                      Dim f As JK_Import_KiP2.JK_Import_KiP2 = Nowy_Program()
+                                      Assert.Equal({"Premia uznaniowa", "Nagroda"}, Kontrolka(Of ComboBox)(f, "ComboBox_Dodatek").Items.Cast(Of String))
+                                      f.Close()
+                                  End Sub, "Lista dodatków rozdzielona średnikiem", "Premia uznaniowa;Nagroda"))
     End Sub
 
     <Fact>

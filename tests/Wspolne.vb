@@ -106,6 +106,42 @@ Public Module UI
         Return f
     End Function
 
+    ''' <summary>Runs Akcja with the parameters stored as given (name, value, ...), then stores their defaults back.</summary>
+    Public Sub Z_Parametrami(ByVal Akcja As Action, ByVal ParamArray Pary As String())
+        For i As Integer = 0 To Pary.Length - 1 Step 2
+            JK_Bibliotekax_4.Rejestr_Zapisz(Pary(i), Pary(i + 1))
+        Next
+        Try
+            Akcja()
+        Finally
+            For i As Integer = 0 To Pary.Length - 1 Step 2
+                Dim Nazwa As String = Pary(i)
+                JK_Bibliotekax_4.Rejestr_Zapisz(Nazwa, JK_Bibliotekax_4.MyApp_Par_Dodatkowe.Find(Function(p) p.Nazwa = Nazwa).Wartosc_Domyslna)
+            Next
+        End Try
+    End Sub
+
+    ''' <summary>A new main form with the test workbook chosen through the file dialog, per sheet or as columns.</summary>
+    Public Function Program_Z_Plikiem(ByVal Jako_Kolumny As Boolean) As JK_Import_KiP2.JK_Import_KiP2
+        Dim f As JK_Import_KiP2.JK_Import_KiP2 = Nowy_Program()
+        If Jako_Kolumny Then
+            Kontrolka(Of RadioButton)(f, "RadioButton_JakoKolumny").Checked = True
+        Else
+            Kontrolka(Of ComboBox)(f, "ComboBox_Dodatek").SelectedItem = "Premia uznaniowa"
+        End If
+        Plik_Do_Wskazania = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "dane", "dodatki.xlsx")
+        Kontrolka(Of Button)(f, "Button_Plik").PerformClick()
+        If Jako_Kolumny Then Kontrolka(Of ComboBox)(f, "ComboBox_Arkusz").SelectedIndex = 1
+        Return f
+    End Function
+
+    ''' <summary>Button_WczytajArkusz; the grid's rows.</summary>
+    Public Function Wczytaj(ByVal f As Form) As DataTable
+        Komunikaty.Clear()
+        Kontrolka(Of Button)(f, "Button_WczytajArkusz").PerformClick()
+        Return Kontrolka(Of DataGridView)(f, "DataGridView1").DataSource
+    End Function
+
     ''' <summary>Rows of the company database through the library's own connection.</summary>
     Public Function Baza(ByVal Kolumny As String, ByVal Tabela As String, ByVal Warunek As String) As DataTable
         Return JK_Bibliotekax_4.Tabela_Select(Kolumny, Tabela, Warunek, "")
