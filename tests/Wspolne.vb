@@ -142,8 +142,25 @@ Public Module UI
         Return Kontrolka(Of DataGridView)(f, "DataGridView1").DataSource
     End Function
 
-    ''' <summary>Rows of the company database through the library's own connection.</summary>
-    Public Function Baza(ByVal Kolumny As String, ByVal Tabela As String, ByVal Warunek As String) As DataTable
-        Return JK_Bibliotekax_4.Tabela_Select(Kolumny, Tabela, Warunek, "")
+    ''' <summary>The values of the payment elements of one pay type on one payment, in the order written.</summary>
+    Public Function Wartosci(ByVal Wyplata As Integer, ByVal Typ As Integer) As List(Of Double)
+        Dim dt As New DataTable
+        Using k As New SqlClient.SqlCommand("SELECT WPE_Wartosc FROM CDN.WypElementy WHERE WPE_WplId = @wyplata AND WPE_TwpId = @typ ORDER BY WPE_WpeId", JK_Bibliotekax_4.Connection_Baza)
+            k.Parameters.AddWithValue("@wyplata", Wyplata)
+            k.Parameters.AddWithValue("@typ", Typ)
+            dt.Load(k.ExecuteReader())
+        End Using
+        Return dt.Rows.Cast(Of DataRow).Select(Function(r) CDbl(r(0))).ToList()
+    End Function
+
+    ''' <summary>Button_Zapisz behind the demo check (the test's own assignment); the status window's text.</summary>
+    Public Function Importuj(ByVal f As Form) As String
+        JK_Bibliotekax_4._Czy_Wersja_Demo = False
+        Try
+            Kontrolka(Of Button)(f, "Button_Zapisz").PerformClick()
+        Finally
+            JK_Bibliotekax_4._Czy_Wersja_Demo = True
+        End Try
+        Return Application.OpenForms.OfType(Of JK_Bibliotekax_4.Form_Status).Single.Opis.Text
     End Function
 End Module
