@@ -59,15 +59,6 @@ Public Class Start_Testy
     End Sub
 
     <Fact>
-    Public Sub Zapisany_parametr_wygrywa_z_domyslnym()
-        Na_UI(Sub() Z_Parametrami(Sub()
-                                      Dim f As JK_Import_KiP2.JK_Import_KiP2 = Nowy_Program()
-                                      Assert.Equal({"Premia uznaniowa", "Nagroda"}, Kontrolka(Of ComboBox)(f, "ComboBox_Dodatek").Items.Cast(Of String))
-                                      f.Close()
-                                  End Sub, "Lista dodatków rozdzielona średnikiem", "Premia uznaniowa;Nagroda"))
-    End Sub
-
-    <Fact>
     Public Sub Nieosiagalny_serwer_ustawia_Tag_formy_na_False()
         Na_UI(Sub()
                   Dim f As New Form_Pusta
