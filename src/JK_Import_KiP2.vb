@@ -373,6 +373,8 @@ Public Class JK_Import_KiP2
                                 'Nazwisko + Imię + DataUrodzenia
                                 Select Case Rodzaj_Kolumny_Laczonej
                                     Case "pojedyncza kolumna"
+                                        ' A single column holds the acronym itself, used as PRA_Kod.
+                                        Pracownik = CType(Pracownicy.Item("PRA_Kod = '" & r("Pracownik").ToString.Trim.Replace("'", "''") & "'"), CDNPrac.Pracownik)
                                     Case "Imię + Nazwisko"
 
                                         ' The first matching employee is used when names repeat.

@@ -72,22 +72,25 @@ Public Class Import_Testy
               End Sub)
     End Sub
 
-    <Fact>
-    Public Sub Import_kolumn_z_kluczem_laczonym_i_data_urodzenia()
+    <Theory>
+    <InlineData("Nazwisko + Imię + DataUrodzenia", "Nazwisko + Imię + data urodzenia")>
+    <InlineData("pojedyncza kolumna", "AKRONIM")>
+    Public Sub Import_kolumn_z_kluczem_laczonym(ByVal Rodzaj As String, ByVal Kolumny As String)
         Na_UI(Sub() Z_Parametrami(Sub()
                                       Dim f As JK_Import_KiP2.JK_Import_KiP2 = Program_Z_Plikiem(True)
                                       Kontrolka(Of RadioButton)(f, "RB_Laczona").Checked = True
                                       Wczytaj(f)
-                                      Dim Nagroda_Kowalski As Integer = Wartosci(1, 5).Count
+                                      Dim Nagroda_Kowalski As Integer = Wartosci(1, 5).Count, Premia_Kowalski As Integer = Wartosci(1, 1).Count
                                       Dim Status As String = Importuj(f)
                                       Assert.Equal(150.25, Wartosci(1, 1).Last)
+                                      Assert.Equal(Premia_Kowalski + 1, Wartosci(1, 1).Count)
                                       Assert.Equal(400, Wartosci(2, 5).Last)
                                       Assert.Equal(Nagroda_Kowalski, Wartosci(1, 5).Count)
                                       Assert.Contains("Brak dodatku: Premia roczna", Status)
                                       f.Close()
                                   End Sub, "Lista dodatków (kolumn) rozdzielona średnikiem przy imporcie wg kolumn", "Premia uznaniowa;Nagroda;Premia roczna",
                                   "Mapowanie listy dodatków do kolumn arkusza", "Premia uznaniowa^PREMIA." & vbCrLf & "UZNANIOWA~Premia roczna^Nagroda",
-                                  "Rodzaj kolumny łączonej (Akronim/Kod pracownika)", "Nazwisko + Imię + DataUrodzenia"))
+                                  "Rodzaj kolumny łączonej (Akronim/Kod pracownika)", Rodzaj, "Nazwy kolumn zawierającej łączony Akronim/Kod pracownika", Kolumny))
     End Sub
 
     <Fact>
