@@ -31,8 +31,8 @@ Public Class JK_Import_KiP2
         If (OpenFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK) Then
             ' IMEX=1 reads mixed-type columns as text, and HDR=YES takes the first row as headers.
             connectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & OpenFileDialog1.FileName & ";Extended Properties='Excel 12.0;IMEX=1;HDR=YES';"
-            ' This connection is only used to list sheets. Loading the data opens its own
-            ' connection through the adapter connection string.
+            ' This connection is only used to list sheets and is closed once they are listed.
+            ' Loading the data opens its own connection through the adapter connection string.
             excelConnection = New OleDbConnection(connectionString)
             excelConnection.Open()
             Button_WczytajArkusz.Enabled = True
@@ -48,6 +48,7 @@ Public Class JK_Import_KiP2
             ' The Tables schema with restriction "TABLE" lists the worksheets and named ranges of
             ' the workbook.
             schemaTable = excelConnection.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
+            excelConnection.Close()
             ComboBox_Arkusz.DataSource = schemaTable
             ComboBox_Arkusz.DisplayMember = "TABLE_NAME"
             ' This preselects the first entry and assumes the workbook lists at least one table.
@@ -185,7 +186,7 @@ Public Class JK_Import_KiP2
                     ' Every entry needs a '^'. Without one, n(1) throws and the whole load ends in
                     ' the catch below.
                     Dim n() As String = nazwa.Split("^")
-                    If Not dict_Nazwy_Pary.ContainsKey(n(0)) Then
+                    If Not dict_Nazwy_Pary.ContainsKey(n(0).ToUpper) Then
                         ' Keys and values are stored upper-cased and looked up with nazwa.ToUpper,
                         ' so matching ignores case.
                         dict_Nazwy_Pary.Add(n(0).ToUpper, n(1).ToUpper)

@@ -84,6 +84,11 @@ Namespace Global.System.Data.OleDb
             Return n - 1
         End Function
 
+        ''' <summary>Drops the sheets that Open read.</summary>
+        Public Sub Close()
+            Arkusze.Tables.Clear()
+        End Sub
+
         Public Sub Dispose() Implements IDisposable.Dispose
             Arkusze.Dispose()
         End Sub
