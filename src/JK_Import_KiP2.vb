@@ -375,17 +375,17 @@ Public Class JK_Import_KiP2
                                 Select Case Rodzaj_Kolumny_Laczonej
                                     Case "pojedyncza kolumna"
                                         ' A single column holds the acronym itself, used as PRA_Kod.
-                                        Pracownik = CType(Pracownicy.Item("PRA_Kod = '" & r("Pracownik").ToString.Trim.Replace("'", "''") & "'"), CDNPrac.Pracownik)
+                                        Pracownik = Pracownicy.Item("PRA_Kod = '" & r("Pracownik").ToString.Trim.Replace("'", "''") & "'")
                                     Case "Imię + Nazwisko"
 
                                         ' The first matching employee is used when names repeat.
                                         ' If there is no match, Rows(0) throws and the row is
                                         ' reported by the outer catch.
                                         Dim dt_pracownik As DataTable = Tabela_Select("PRI_Kod as Pracownik", "CDN.Pracidx", "rtrim(PRI_Imie1) + N' ' + rtrim(PRI_Nazwisko) = '" & r("Pracownik").ToString.Trim.Replace("'", "''") & "'", "")
-                                        Pracownik = CType(Pracownicy.Item("PRA_Kod = '" & dt_pracownik.Rows(0).Item("Pracownik") & "'"), CDNPrac.Pracownik)
+                                        Pracownik = Pracownicy.Item("PRA_Kod = '" & dt_pracownik.Rows(0).Item("Pracownik") & "'")
                                     Case "Nazwisko + Imię"
                                         Dim dt_pracownik As DataTable = Tabela_Select("PRI_Kod as Pracownik", "CDN.Pracidx", "rtrim(PRI_Nazwisko) + N' ' + rtrim(PRI_Imie1) = '" & r("Pracownik").ToString.Trim.Replace("'", "''") & "'", "")
-                                        Pracownik = CType(Pracownicy.Item("PRA_Kod = '" & dt_pracownik.Rows(0).Item("Pracownik") & "'"), CDNPrac.Pracownik)
+                                        Pracownik = Pracownicy.Item("PRA_Kod = '" & dt_pracownik.Rows(0).Item("Pracownik") & "'")
 
                                     Case "Nazwisko + Imię + DataUrodzenia"
                                         ' CONVERT style 120 yields yyyy-mm-dd, so the key must
@@ -393,7 +393,7 @@ Public Class JK_Import_KiP2
                                         ' to PracEtaty can return several rows per employee; only
                                         ' the first is used.
                                         Dim dt_pracownik As DataTable = Tabela_Select("PRI_Kod as Pracownik", "CDN.Pracidx INNER JOIN CDN.PracEtaty ON CDN.Pracidx.PRI_PraId = CDN.PracEtaty.PRE_PraId", "rtrim(PRI_Nazwisko) + N' ' + rtrim(PRI_Imie1) + N' ' + (CONVERT(nvarchar(10), CDN.PracEtaty.PRE_DataUr, 120)) = '" & r("Pracownik").ToString.Trim.Replace("'", "''") & "'", "")
-                                        Pracownik = CType(Pracownicy.Item("PRA_Kod = '" & dt_pracownik.Rows(0).Item("Pracownik") & "'"), CDNPrac.Pracownik)
+                                        Pracownik = Pracownicy.Item("PRA_Kod = '" & dt_pracownik.Rows(0).Item("Pracownik") & "'")
 
                                     Case Else
 
@@ -401,16 +401,16 @@ Public Class JK_Import_KiP2
                                 oo()
                             ElseIf RB_Nazwisko.Checked Then
                                 Dim dt_pracownik As DataTable = Tabela_Select("PRI_Kod as Pracownik", "CDN.Pracidx", "rtrim(PRI_Nazwisko) + N' ' + rtrim(PRI_Imie1) = '" & r("Pracownik").ToString.Trim.Replace("'", "''") & "'", "")
-                                Pracownik = CType(Pracownicy.Item("PRA_Kod = '" & dt_pracownik.Rows(0).Item("Pracownik") & "'"), CDNPrac.Pracownik)
+                                Pracownik = Pracownicy.Item("PRA_Kod = '" & dt_pracownik.Rows(0).Item("Pracownik") & "'")
                             ElseIf RB_Imie.Checked Then
                                 Dim dt_pracownik As DataTable = Tabela_Select("PRI_Kod as Pracownik", "CDN.Pracidx", "rtrim(PRI_Imie1) + N' ' + rtrim(PRI_Nazwisko) = '" & r("Pracownik").ToString.Trim.Replace("'", "''") & "'", "")
-                                Pracownik = CType(Pracownicy.Item("PRA_Kod = '" & dt_pracownik.Rows(0).Item("Pracownik") & "'"), CDNPrac.Pracownik)
+                                Pracownik = Pracownicy.Item("PRA_Kod = '" & dt_pracownik.Rows(0).Item("Pracownik") & "'")
                             ElseIf RB_PESEL.Checked Then
                                 Dim dt_pracownik As DataTable = Tabela_Select("PRI_Kod as Pracownik", "CDN.Pracidx", "rtrim(PRI_PESEL) = '" & r("Pracownik").ToString.Trim.Replace("'", "''") & "'", "")
-                                Pracownik = CType(Pracownicy.Item("PRA_Kod = '" & dt_pracownik.Rows(0).Item("Pracownik") & "'"), CDNPrac.Pracownik)
+                                Pracownik = Pracownicy.Item("PRA_Kod = '" & dt_pracownik.Rows(0).Item("Pracownik") & "'")
                             Else
                                 ' In acronym mode the cell value is used directly as PRA_Kod.
-                                Pracownik = CType(Pracownicy.Item("PRA_Kod = '" & r("Pracownik").ToString.Trim.Replace("'", "''") & "'"), CDNPrac.Pracownik)
+                                Pracownik = Pracownicy.Item("PRA_Kod = '" & r("Pracownik").ToString.Trim.Replace("'", "''") & "'")
                             End If
 
                             Dim Wyplaty As Wyplaty = AdoSession.CreateObject("CDNWyplaty.Wyplaty")
@@ -587,15 +587,15 @@ Public Class JK_Import_KiP2
                                 ' option falls through to the acronym lookup.
                                 If RB_Nazwisko.Checked Then
                                     Dim dt_pracownik As DataTable = Tabela_Select("PRI_Kod as Pracownik", "CDN.Pracidx", "rtrim(PRI_Nazwisko) + N' ' + rtrim(PRI_Imie1) = '" & r("Pracownik").ToString.Trim.Replace("'", "''") & "'", "")
-                                    Pracownik = CType(Pracownicy.Item("PRA_Kod = '" & dt_pracownik.Rows(0).Item("Pracownik") & "'"), CDNPrac.Pracownik)
+                                    Pracownik = Pracownicy.Item("PRA_Kod = '" & dt_pracownik.Rows(0).Item("Pracownik") & "'")
                                 ElseIf RB_Imie.Checked Then
                                     Dim dt_pracownik As DataTable = Tabela_Select("PRI_Kod as Pracownik", "CDN.Pracidx", "rtrim(PRI_Imie1) + N' ' + rtrim(PRI_Nazwisko) = '" & r("Pracownik").ToString.Trim.Replace("'", "''") & "'", "")
-                                    Pracownik = CType(Pracownicy.Item("PRA_Kod = '" & dt_pracownik.Rows(0).Item("Pracownik") & "'"), CDNPrac.Pracownik)
+                                    Pracownik = Pracownicy.Item("PRA_Kod = '" & dt_pracownik.Rows(0).Item("Pracownik") & "'")
                                 ElseIf RB_PESEL.Checked Then
                                     Dim dt_pracownik As DataTable = Tabela_Select("PRI_Kod as Pracownik", "CDN.Pracidx", "rtrim(PRI_PESEL) = '" & r("Pracownik").ToString.Trim.Replace("'", "''") & "'", "")
-                                    Pracownik = CType(Pracownicy.Item("PRA_Kod = '" & dt_pracownik.Rows(0).Item("Pracownik") & "'"), CDNPrac.Pracownik)
+                                    Pracownik = Pracownicy.Item("PRA_Kod = '" & dt_pracownik.Rows(0).Item("Pracownik") & "'")
                                 Else
-                                    Pracownik = CType(Pracownicy.Item("PRA_Kod = '" & r("Pracownik").ToString.Trim.Replace("'", "''") & "'"), CDNPrac.Pracownik)
+                                    Pracownik = Pracownicy.Item("PRA_Kod = '" & r("Pracownik").ToString.Trim.Replace("'", "''") & "'")
                                 End If
                                 Try
                                     Wyplata = Wyplaty.Item("WPL_LplId = " & ComboBox_Listy.SelectedValue.ToString & " and WPL_PraId = " & CStr(Pracownik.ID))
