@@ -160,10 +160,10 @@ Public Class JK_Import_KiP2
                 Dim SelectStr As String = "SELECT * FROM  [" & ComboBox_Arkusz.Text.Trim & Rejestr_Odczytaj("Zakres danych z nagłówkami przy imporcie wg kolumn", False).ToString.Trim & "]  "
 
                 Dim oleDbDataAdapter1 As New OleDbDataAdapter(SelectStr, ConStr)
-                Dim OutputProductsDataTable As New DataTable()
+                Dim Dane_Arkusza As New DataTable()
 
                 'fill the table with the query
-                oleDbDataAdapter1.Fill(OutputProductsDataTable)
+                oleDbDataAdapter1.Fill(Dane_Arkusza)
                 oleDbDataAdapter1.Dispose()
 
                 Dim Kolumna_Akronim As String = Rejestr_Odczytaj("Nazwa kolumny zawierającej Akronim/Kod pracownika", False).ToString.Trim
@@ -226,7 +226,7 @@ Public Class JK_Import_KiP2
 
                 dt.BeginLoadData()
                 Dim row_nowy As DataRow
-                For loop_rows As Integer = 0 To OutputProductsDataTable.Rows.Count - 1
+                For loop_rows As Integer = 0 To Dane_Arkusza.Rows.Count - 1
                     row_nowy = dt.NewRow
                     For loop_kol As Integer = 0 To dt.Columns.Count - 1
                         If loop_kol = 0 Then
@@ -236,12 +236,12 @@ Public Class JK_Import_KiP2
                             ' This path always uses that parameter, not the single acronym column
                             ' name.
                             For lp As Integer = 0 To Kolumna_Laczona.Split("+").Length - 1
-                                row_nowy(loop_kol) = row_nowy(loop_kol) & OutputProductsDataTable.Rows(loop_rows).Item(Kolumna_Laczona.Split("+")(lp).Trim) & " "
+                                row_nowy(loop_kol) = row_nowy(loop_kol) & Dane_Arkusza.Rows(loop_rows).Item(Kolumna_Laczona.Split("+")(lp).Trim) & " "
                             Next
 
                             row_nowy(loop_kol) = row_nowy(loop_kol).ToString.Trim
                         Else
-                            row_nowy(loop_kol) = OutputProductsDataTable.Rows(loop_rows).Item(dt.Columns(loop_kol).Caption)
+                            row_nowy(loop_kol) = Dane_Arkusza.Rows(loop_rows).Item(dt.Columns(loop_kol).Caption)
                             ' A blank amount is stored as "0", so it counts as zero when zero rows
                             ' are skipped during import.
                             If row_nowy(loop_kol).ToString.Trim = "" Then row_nowy(loop_kol) = "0"
